@@ -253,12 +253,10 @@ Public Class Form1
         Next
 
         '' Calcula Pico Maximo e Minimo
-        pre_eq_data.max_peak = -1
-        pre_eq_data.min_peak = 1
+        pre_eq_data.max_peak = Double.NegativeInfinity
+        pre_eq_data.min_peak = Double.PositiveInfinity
         pre_eq_data.max_peak_pos = -1
         pre_eq_data.min_peak_pos = -1
-        ' Maximum starts at -1 and minimum at +1. A response lying entirely below -1 dB keeps
-        ' max_peak at -1 with position -1, and one entirely above +1 dB keeps min_peak at 1.
         For i = 0 To N - 1
             If dBvalue(i) > pre_eq_data.max_peak Then
                 pre_eq_data.max_peak = dBvalue(i)
@@ -285,14 +283,12 @@ Public Class Form1
 
         ''Calcula o tap com a maior potencia apos o main tap.
 
-        Dim high_db As Integer = -100
+        Dim high_db As Double = -100
         ' The search starts at index 8, the first tap after the main tap. Strict > keeps the
         ' earliest tap on ties. If every post-main tap is -100, position 0 is left and reported as
         ' tap 1.
         Dim high_db_pos As Integer = 0
         For i = pre_eq_data.main_tap_location To pre_eq_data.num_taps - 1
-            ' high_db is an Integer, so each accepted value is rounded. A later tap has to beat
-            ' the rounded figure, not the exact one.
             If pre_eq_data.tap_info(i).rel_pwr_mag > high_db Then
                 high_db = pre_eq_data.tap_info(i).rel_pwr_mag
                 high_db_pos = i
