@@ -44,9 +44,6 @@ Public Class Form1
 
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' The editor is parented to the list so that SubItem.Bounds, which is in list coordinates,
-        ' places it exactly over the cell.
-        TextBox_edit.Parent = listview_taps
         TextBox_edit.Hide()
         TextBox_edit.Focus()
         listview_taps.FullRowSelect = True
@@ -631,7 +628,7 @@ Public Class Form1
 
         Dim combo_pos As Integer
         hitinfo = listview_taps.HitTest(e.X, e.Y)
-        TextBox_edit.Bounds = hitinfo.SubItem.Bounds
+        TextBox_edit.Bounds = RectangleToClient(listview_taps.RectangleToScreen(hitinfo.SubItem.Bounds))
 
 
         If hitinfo.Item IsNot Nothing Then
@@ -645,8 +642,8 @@ Public Class Form1
         End If
         TextBox_edit.Text = hitinfo.SubItem.Text
 
-        TextBox_edit.Focus()
         TextBox_edit.Show()
+        TextBox_edit.Focus()
 
     End Sub
 
@@ -668,6 +665,7 @@ Public Class Form1
             pre_eq_data.tap_info(hitinfo.Item.Index).imag = converte_hex(TextBox_edit.Text)
 
         End If
+        pre_eq_data.tap_info(hitinfo.Item.Index).TE = Convert.ToDouble(pre_eq_data.tap_info(hitinfo.Item.Index).real) ^ 2 + Convert.ToDouble(pre_eq_data.tap_info(hitinfo.Item.Index).imag) ^ 2
 
         TextBox_edit.Hide()
         calcula()
