@@ -18,7 +18,6 @@ Namespace Global.System.Windows.Forms.DataVisualization.Charting
     End Enum
 
     Public Enum IntervalAutoMode
-        FixedCount
         VariableCount
     End Enum
 
@@ -42,7 +41,6 @@ Namespace Global.System.Windows.Forms.DataVisualization.Charting
         End Sub
 
         Public Sub EndInit() Implements ISupportInitialize.EndInit
-            Invalidate()
         End Sub
 
         ' The pane is built anew from the chart's model at every paint.
