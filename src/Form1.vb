@@ -61,6 +61,10 @@ Public Class Form1
             MessageBox.Show("Error: input string must have 200 chars. Actual size is  " & string_len.ToString)
             Exit Sub
         End If
+        If Not TextBox1.Text.All(AddressOf Uri.IsHexDigit) Then
+            MessageBox.Show("Error: input string must hold hex digits only")
+            Exit Sub
+        End If
 
 
         ' The header bytes are main tap location (chars 0-1), taps per symbol (chars 2-3) and
@@ -649,6 +653,8 @@ Public Class Form1
 
     Private Sub TextBox_edit_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox_edit.LostFocus
         Dim combo_pos As Integer
+        ' An edit that is not 1 to 4 hex digits keeps the cell's previous value.
+        If TextBox_edit.TextLength = 0 Or TextBox_edit.TextLength > 4 Or Not TextBox_edit.Text.All(AddressOf Uri.IsHexDigit) Then TextBox_edit.Text = hitinfo.SubItem.Text
         hitinfo.SubItem.Text() = TextBox_edit.Text
         If hitinfo.Item IsNot Nothing Then
             combo_pos = hitinfo.Item.SubItems.IndexOf(hitinfo.SubItem)

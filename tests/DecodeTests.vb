@@ -69,6 +69,7 @@ Public Class DecodeTests
     <Theory>
     <InlineData(199, "08011800")>
     <InlineData(200, "08021800")>
+    <InlineData(200, "08O11800")>
     Public Sub BadInputShowsMessageAndDecodesNothing(ByVal length As Integer, ByVal header As String)
         Dim shown As Form = Nothing
         Using closer As New Timer() With {.Interval = 100}

@@ -24,6 +24,18 @@ Public Class EditTests
     End Sub
 
     <Fact>
+    Public Sub TextThatIsNotHexKeepsTheTap()
+        Using form = Decoded(Sample)
+            DoubleClickCell(form, 8, 1).Text = "XYZ"
+            form.Controls("TextBox1").Focus()
+            Application.DoEvents()
+            Dim row = CType(form.Controls("listview_taps"), ListView).Items(8).SubItems
+            Assert.Equal({"FFEF", "-17"}, {row(1).Text, row(3).Text})
+            Assert.Contains("Post MTE = 17089", form.Controls("TextBox2").Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OnlyHexColumnsOpenTheEditor()
         Using form = Decoded(Sample)
             Assert.Same(form.Controls("listview_taps"), DoubleClickCell(form, 8, 3))
