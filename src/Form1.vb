@@ -632,7 +632,6 @@ Public Class Form1
 
         Dim combo_pos As Integer
         hitinfo = listview_taps.HitTest(e.X, e.Y)
-        TextBox_edit.Bounds = RectangleToClient(listview_taps.RectangleToScreen(hitinfo.SubItem.Bounds))
 
 
         If hitinfo.Item IsNot Nothing Then
@@ -644,6 +643,7 @@ Public Class Form1
 
             Exit Sub
         End If
+        TextBox_edit.Bounds = RectangleToClient(listview_taps.RectangleToScreen(hitinfo.SubItem.Bounds))
         TextBox_edit.Text = hitinfo.SubItem.Text
 
         TextBox_edit.Show()

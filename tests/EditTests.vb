@@ -40,5 +40,11 @@ Public Class EditTests
         Using form = Decoded(Sample)
             Assert.Same(form.Controls("listview_taps"), DoubleClickCell(form, 8, 3))
         End Using
+        Using form As New Form1()
+            form.Show()
+            ' Before Calc the table has no rows, so this double-click hits no cell.
+            Raise(form.Controls("listview_taps"), "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 20, 40, 0))
+            Assert.False(form.Controls("TextBox_edit").Visible)
+        End Using
     End Sub
 End Class
