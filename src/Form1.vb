@@ -421,12 +421,12 @@ Public Class Form1
 
         Dim j, i, mmax, stride, k, l, m, p As Integer
         Dim wtemp_r, wtemp_i, temp_r, temp_i As Double
-        Dim work_buffer(), signal_real_input(), signal_imag_input() As complex_value
+        Dim work_buffer(), signal_real_input(), swap_buffer() As complex_value
 
 
         Dim pi As Double = 3.14159265358979323846
         ReDim signal_real_input(n)
-        ReDim signal_imag_input(n)
+        ReDim swap_buffer(n)
         ReDim work_buffer(n)
 
         For j = 0 To n - 1
@@ -448,13 +448,13 @@ Public Class Form1
             ' These three loops swap work_buffer and y. The previous stage's output becomes this
             ' stage's input, and the old input buffer receives the new output.
             For j = 0 To n - 1
-                signal_imag_input(j) = work_buffer(j)
+                swap_buffer(j) = work_buffer(j)
             Next
             For j = 0 To n - 1
                 work_buffer(j) = y(j)
             Next
             For j = 0 To n - 1
-                y(j) = signal_imag_input(j)
+                y(j) = swap_buffer(j)
             Next
             l = 0
             i = mmax
@@ -548,35 +548,35 @@ Public Class Form1
 
         Next
 
-        Dim iiiii As Integer = 1
+        Dim peak_index As Integer = 1
 
         cur = peaks.Item(0)
         dist = 0
-        Do While ((iiiii < peaks.Count) And (iiiii - 1 < dips.Count))
+        Do While ((peak_index < peaks.Count) And (peak_index - 1 < dips.Count))
 
-            cur = Math.Min(cur, dips.Item(iiiii - 1))
+            cur = Math.Min(cur, dips.Item(peak_index - 1))
 
-            If (dips.Item(iiiii - 1) <= cur) Then
-                dist = dipsPos.Item(iiiii - 1)
+            If (dips.Item(peak_index - 1) <= cur) Then
+                dist = dipsPos.Item(peak_index - 1)
             End If
 
             ' Elimina picos falsos
-            If (Math.Abs(peaks.Item(iiiii) - dips.Item(iiiii - 1)) < min_depth) Then
+            If (Math.Abs(peaks.Item(peak_index) - dips.Item(peak_index - 1)) < min_depth) Then
 
-                peaks.Remove(iiiii)
-                peaksPos.Remove(iiiii)
-                dips.Remove(iiiii - 1)
-                dipsPos.Remove(iiiii - 1)
+                peaks.Remove(peak_index)
+                peaksPos.Remove(peak_index)
+                dips.Remove(peak_index - 1)
+                dipsPos.Remove(peak_index - 1)
             Else
-                dips.Item(iiiii - 1) = Math.Min((dips.Item(iiiii - 1)), cur)
+                dips.Item(peak_index - 1) = Math.Min((dips.Item(peak_index - 1)), cur)
                 Dim dist2 As Double
-                If (dips.Item(iiiii - 1) <= cur) Then
-                    dist2 = dipsPos.Item(iiiii - 1)
+                If (dips.Item(peak_index - 1) <= cur) Then
+                    dist2 = dipsPos.Item(peak_index - 1)
                 End If
-                dipsPos.Item(iiiii - 1) = dist2
+                dipsPos.Item(peak_index - 1) = dist2
                 cur = peaks.Item(0)
                 dist = 0
-                iiiii += 1
+                peak_index += 1
             End If
         Loop
 
@@ -630,16 +630,16 @@ Public Class Form1
     Private Sub listview_taps_MouseDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles listview_taps.MouseDoubleClick
 
 
-        Dim combo_pos As Integer
+        Dim subitem_index As Integer
         hitinfo = listview_taps.HitTest(e.X, e.Y)
 
 
         If hitinfo.Item IsNot Nothing Then
-            combo_pos = hitinfo.Item.SubItems.IndexOf(hitinfo.SubItem)
+            subitem_index = hitinfo.Item.SubItems.IndexOf(hitinfo.SubItem)
         End If
 
-        ' Only the two hex text columns can be edited. A miss leaves combo_pos at 0 and exits.
-        If combo_pos <> 1 And combo_pos <> 2 Then
+        ' Only the two hex text columns can be edited. A miss leaves subitem_index at 0 and exits.
+        If subitem_index <> 1 And subitem_index <> 2 Then
 
             Exit Sub
         End If
@@ -652,21 +652,21 @@ Public Class Form1
     End Sub
 
     Private Sub TextBox_edit_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox_edit.LostFocus
-        Dim combo_pos As Integer
+        Dim subitem_index As Integer
         ' An edit that is not 1 to 4 hex digits keeps the cell's previous value.
         If TextBox_edit.TextLength = 0 Or TextBox_edit.TextLength > 4 Or Not TextBox_edit.Text.All(AddressOf Uri.IsHexDigit) Then TextBox_edit.Text = hitinfo.SubItem.Text
         hitinfo.SubItem.Text() = TextBox_edit.Text
         If hitinfo.Item IsNot Nothing Then
-            combo_pos = hitinfo.Item.SubItems.IndexOf(hitinfo.SubItem)
+            subitem_index = hitinfo.Item.SubItems.IndexOf(hitinfo.SubItem)
         End If
 
-        If combo_pos = 1 Then
+        If subitem_index = 1 Then
             ' Rows are added in tap order from 0, so the row index equals the tap index.
             pre_eq_data.tap_info(hitinfo.Item.Index).real_txt = TextBox_edit.Text
             pre_eq_data.tap_info(hitinfo.Item.Index).real = converte_hex(TextBox_edit.Text)
 
         End If
-        If combo_pos = 2 Then
+        If subitem_index = 2 Then
             pre_eq_data.tap_info(hitinfo.Item.Index).imag_txt = TextBox_edit.Text
             pre_eq_data.tap_info(hitinfo.Item.Index).imag = converte_hex(TextBox_edit.Text)
 
