@@ -122,10 +122,7 @@ Public Class Form1
         TextBox2.Text = "String Len = " & string_len.ToString & " chars" & vbCrLf & "Main tap location = " & pre_eq_data.main_tap_location.ToString & vbCrLf & "Taps per symbol = " & pre_eq_data.taps_per_symbol.ToString & vbCrLf & "Number of taps  = " & pre_eq_data.num_taps.ToString & vbCrLf
 
         Dim i As Integer
-        Dim main_real As Integer
         '' Calcula potencia do canal ate um simbolo antes do main_tap         
-        main_real = pre_eq_data.tap_info(7).real
-
         pre_eq_data.PreMTE = 0
         ' Indices 0..6 are taps 1..7, the symbols before main tap 8.
         For i = 0 To 6
@@ -421,17 +418,13 @@ Public Class Form1
 
         Dim j, i, mmax, stride, k, l, m, p As Integer
         Dim wtemp_r, wtemp_i, temp_r, temp_i As Double
-        Dim work_buffer(), signal_real_input(), swap_buffer() As complex_value
+        Dim work_buffer(), swap_buffer() As complex_value
 
 
         Dim pi As Double = 3.14159265358979323846
-        ReDim signal_real_input(n)
         ReDim swap_buffer(n)
         ReDim work_buffer(n)
 
-        For j = 0 To n - 1
-            signal_real_input(j) = y(j)
-        Next
         ' Only copies are written, so the caller's input array stays unchanged. Intermediate
         ' stages use y itself as scratch space.
         For j = 0 To n - 1
@@ -499,13 +492,9 @@ Public Class Form1
     Public Function calculate_delay(ByVal frMag() As Double, ByVal symbol_rate As Double) As Double
 
 
-        Dim firstpeak As Double = -1
-        Dim firstdip As Double = -1
         Dim half As Double = 0.5
-        Dim full As Double = 2 * half
         Dim peak_level As Double
         Dim start_pos As Integer
-        Dim offset As Double = 0
 
         Dim peaks As New ArrayList(frMag.Length)
         Dim peaksPos As New ArrayList(frMag.Length)
@@ -655,7 +644,7 @@ Public Class Form1
         Dim subitem_index As Integer
         ' An edit that is not 1 to 4 hex digits keeps the cell's previous value.
         If TextBox_edit.TextLength = 0 Or TextBox_edit.TextLength > 4 Or Not TextBox_edit.Text.All(AddressOf Uri.IsHexDigit) Then TextBox_edit.Text = hitinfo.SubItem.Text
-        hitinfo.SubItem.Text() = TextBox_edit.Text
+        hitinfo.SubItem.Text = TextBox_edit.Text
         If hitinfo.Item IsNot Nothing Then
             subitem_index = hitinfo.Item.SubItems.IndexOf(hitinfo.SubItem)
         End If
@@ -671,7 +660,7 @@ Public Class Form1
             pre_eq_data.tap_info(hitinfo.Item.Index).imag = converte_hex(TextBox_edit.Text)
 
         End If
-        pre_eq_data.tap_info(hitinfo.Item.Index).TE = Convert.ToDouble(pre_eq_data.tap_info(hitinfo.Item.Index).real) ^ 2 + Convert.ToDouble(pre_eq_data.tap_info(hitinfo.Item.Index).imag) ^ 2
+        pre_eq_data.tap_info(hitinfo.Item.Index).TE = pre_eq_data.tap_info(hitinfo.Item.Index).real ^ 2 + pre_eq_data.tap_info(hitinfo.Item.Index).imag ^ 2
 
         TextBox_edit.Hide()
         calcula()
@@ -682,8 +671,6 @@ Public Class Form1
     ''' and "01EE" gives 494. Text that is not hex makes Convert.ToInt16 throw.
     ''' </summary>
     Public Function converte_hex(ByVal input_data As String) As Int16
-        Dim output_data As Int16
-        output_data = Convert.ToInt16(input_data, 16)
-        Return output_data
+        Return Convert.ToInt16(input_data, 16)
     End Function
 End Class
