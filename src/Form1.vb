@@ -73,8 +73,8 @@ Public Class Form1
         pre_eq_data.num_taps = Convert.ToInt16(TextBox1.Text.Substring(4, 2), 16)
         pre_eq_data.taps_per_symbol = Convert.ToInt16(TextBox1.Text.Substring(2, 2), 16)
 
-        ' calcula hard-codes indices 0..6 before the main tap, 7 for the main tap and 8..23 after
-        ' it. Any other layout is rejected here.
+        ' Only the layout with the main tap at position 8 of 24 taps, one per symbol, is decoded.
+        ' Any other layout is rejected here.
         If pre_eq_data.main_tap_location <> 8 Or pre_eq_data.taps_per_symbol <> 1 Or pre_eq_data.num_taps <> 24 Then
             MessageBox.Show("Error: invalid data. Will work only for modems with main tap at position #8 and 24 taps")
             Exit Sub
@@ -125,7 +125,7 @@ Public Class Form1
         '' Calcula potencia do canal ate um simbolo antes do main_tap         
         pre_eq_data.PreMTE = 0
         ' Indices 0..6 are taps 1..7, the symbols before main tap 8.
-        For i = 0 To 6
+        For i = 0 To pre_eq_data.main_tap_location - 2
             pre_eq_data.PreMTE += pre_eq_data.tap_info(i).TE
         Next
 
@@ -135,7 +135,7 @@ Public Class Form1
         '' Calcula potencia do canal a partir de um simbolo depois do main_tap
         pre_eq_data.PostMTE = 0
         ' Indices 8..23 are taps 9..24, the symbols after the main tap.
-        For i = 8 To 23
+        For i = pre_eq_data.main_tap_location To pre_eq_data.num_taps - 1
             pre_eq_data.PostMTE += pre_eq_data.tap_info(i).TE
         Next
         TextBox2.Text += "Post MTE = " & pre_eq_data.PostMTE & vbCrLf
@@ -421,7 +421,6 @@ Public Class Form1
         Dim work_buffer(), swap_buffer() As complex_value
 
 
-        Dim pi As Double = 3.14159265358979323846
         ReDim swap_buffer(n)
         ReDim work_buffer(n)
 
@@ -455,8 +454,8 @@ Public Class Form1
             ' pi*j/k.
             For j = 0 To k
                 If (j <> k) Then
-                    wtemp_r = Math.Cos(pi * j / k)
-                    wtemp_i = -flag * Math.Sin(pi * j / k)
+                    wtemp_r = Math.Cos(Math.PI * j / k)
+                    wtemp_i = -flag * Math.Sin(Math.PI * j / k)
 
                     For p = j * (stride + stride) To (j * (stride + stride) + stride - 1)
 
